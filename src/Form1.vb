@@ -258,6 +258,7 @@ Public Class Form1
                 ticksdiff = 0
             End If
         Loop
+        pixelrunning = False
     End Sub
 
     ''' <summary>
