@@ -174,6 +174,10 @@ Public Class Form1
             PictureBox1.Width = bempic
             PictureBox1.Height = bemhoe
             y = bemhoe / 2
+            If pic1 IsNot Nothing Then
+                gr1.Dispose()
+                pic1.Dispose()
+            End If
             pic1 = New Bitmap(bempic, bemhoe)
             gr1 = Graphics.FromImage(pic1)
             gr1.FillRectangle(New SolidBrush(Color.Black), 0, 0, bempic, bemhoe)
@@ -263,15 +267,15 @@ Public Class Form1
 
     ''' <summary>
     ''' While the drift runs, a click gives the position the star should have. The star jumps to
-    ''' that x and a speed is suggested. Otherwise the click adds a track point.
+    ''' that x and a speed is suggested. Otherwise the click adds a track point, up to 100.
     ''' </summary>
     Private Sub PictureBox1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDown
         Dim samp As Double
         Dim xw, xalt, yalt, curra As Integer
         If pixelrunning = True Then
-            xalt = CInt(x)
-            yalt = CInt(y)
-            gr1.FillRectangle(New SolidBrush(Color.Black), xalt, yalt, 3, 3)
+            xalt = CInt(Int(x))
+            yalt = CInt(Int(y))
+            gr1.FillRectangle(New SolidBrush(Color.Black), xalt, yalt, 4, 4)
             xalt = CInt(x)
             x = e.X
             samp = startwinkel
@@ -292,7 +296,7 @@ Public Class Form1
             ' start. Example: speed 1000, with the star 300 px and the click 400 px past xw, gives
             ' 750.
             Label6.Text = "Empfehlung: " & CStr(Int((HScrollBar1.Value * (xalt - xw)) / (x - xw)))
-        Else
+        ElseIf bahnn < 100 Then
             bahnn = bahnn + 1
             bahnx(bahnn) = e.X + 1
             bahny(bahnn) = e.Y + 2
@@ -387,11 +391,13 @@ Public Class Form1
                 ' The highest point (smallest y) pins the track top. The lowest point (index maxy)
                 ' steers the curvature search.
                 For zeil1 = 1 To bahnn
-                    pic1.SetPixel(bahnx(zeil1), bahny(zeil1), Color.White)
-                    pic1.SetPixel(bahnx(zeil1) + 1, bahny(zeil1), Color.White)
-                    pic1.SetPixel(bahnx(zeil1) - 1, bahny(zeil1), Color.White)
-                    pic1.SetPixel(bahnx(zeil1), bahny(zeil1) + 1, Color.White)
-                    pic1.SetPixel(bahnx(zeil1), bahny(zeil1) - 1, Color.White)
+                    If bahnx(zeil1) > 0 And bahnx(zeil1) < pic1.Width - 1 And bahny(zeil1) > 0 And bahny(zeil1) < pic1.Height - 1 Then
+                        pic1.SetPixel(bahnx(zeil1), bahny(zeil1), Color.White)
+                        pic1.SetPixel(bahnx(zeil1) + 1, bahny(zeil1), Color.White)
+                        pic1.SetPixel(bahnx(zeil1) - 1, bahny(zeil1), Color.White)
+                        pic1.SetPixel(bahnx(zeil1), bahny(zeil1) + 1, Color.White)
+                        pic1.SetPixel(bahnx(zeil1), bahny(zeil1) - 1, Color.White)
+                    End If
                     If bahny(zeil1) < minstart Then
                         minstart = bahny(zeil1)
                         minx = zeil1
@@ -412,27 +418,29 @@ Public Class Form1
                 itterstep = 1000
                 minc = 10000
                 ' Tries ShiftX from the x of the point before the highest to the x of the one
-                ' after it, in tenths of that span. The highest point must therefore be neither
-                ' the first nor the last stored point. The loop variable is the ShiftX field
-                ' itself.
-                For ShiftX = CInt(bahnx(minx - 1) - pic1.Width / 2) To CInt(bahnx(minx + 1) - pic1.Width / 2) Step CInt(Math.Abs(bahnx(minx - 1) - bahnx(minx + 1)) / 10)
+                ' after it, in tenths of that span but at least 1 px. The highest point must
+                ' therefore be neither the first nor the last stored point. The loop variable is
+                ' the ShiftX field itself.
+                For ShiftX = CInt(bahnx(minx - 1) - pic1.Width / 2) To CInt(bahnx(minx + 1) - pic1.Width / 2) Step Math.Max(1, CInt(Math.Abs(bahnx(minx - 1) - bahnx(minx + 1)) / 10))
                     aktdev = 10000
                     If minc > 0 Then
                         maxz = 0
                         Curve = mlcurve
                         ' Curve falls from mlcurve by itterstep. When the track passes more than
                         ' 10 px below the lowest point, the loop ends and the step becomes a
-                        ' twentieth of the gap to the last curve that was still 10 px above it.
-                        ' itterstep carries over to the next ShiftX.
+                        ' twentieth of the gap to the last curve that was still 10 px above it, but
+                        ' at least 1. itterstep carries over to the next ShiftX.
                         While Curve > (HScrollBar2.Value - 18000) And maxz = 0
                             Curve = CInt(Curve - itterstep)
                             gr1.FillRectangle(New SolidBrush(Color.Black), 0, 0, pic1.Width, pic1.Height)
                             For zeil1 = 1 To bahnn
-                                pic1.SetPixel(bahnx(zeil1), bahny(zeil1), Color.White)
-                                pic1.SetPixel(bahnx(zeil1) + 1, bahny(zeil1), Color.White)
-                                pic1.SetPixel(bahnx(zeil1) - 1, bahny(zeil1), Color.White)
-                                pic1.SetPixel(bahnx(zeil1), bahny(zeil1) + 1, Color.White)
-                                pic1.SetPixel(bahnx(zeil1), bahny(zeil1) - 1, Color.White)
+                                If bahnx(zeil1) > 0 And bahnx(zeil1) < pic1.Width - 1 And bahny(zeil1) > 0 And bahny(zeil1) < pic1.Height - 1 Then
+                                    pic1.SetPixel(bahnx(zeil1), bahny(zeil1), Color.White)
+                                    pic1.SetPixel(bahnx(zeil1) + 1, bahny(zeil1), Color.White)
+                                    pic1.SetPixel(bahnx(zeil1) - 1, bahny(zeil1), Color.White)
+                                    pic1.SetPixel(bahnx(zeil1), bahny(zeil1) + 1, Color.White)
+                                    pic1.SetPixel(bahnx(zeil1), bahny(zeil1) - 1, Color.White)
+                                End If
                             Next
                             itterstepc = 0
                             ' Samples a quarter turn beyond each visible end. A point is counted
@@ -447,7 +455,7 @@ Public Class Form1
                                             itterstepc = itterstepc + Math.Abs(bahny(zeil1) - aff1)
                                             If zeil1 = maxy And aff1 > (bahny(zeil1) + 10) Then
                                                 maxz = 1
-                                                itterstep = CInt((mlcurve - Curve) / 20)
+                                                itterstep = Math.Max(1, CInt((mlcurve - Curve) / 20))
                                             End If
                                             If zeil1 = maxy And aff1 < bahny(zeil1) - 10 Then
                                                 mlcurve = Curve
@@ -478,8 +486,8 @@ Public Class Form1
                 Next
                 ' Only the best Curve and ShiftX are applied. ShiftY keeps the value set from the
                 ' highest point.
-                HScrollBar2.Value = storea
-                Curve = storea
+                HScrollBar2.Value = Math.Min(storea, HScrollBar2.Maximum)
+                Curve = HScrollBar2.Value
                 HScrollBar4.Value = storeb
                 ShiftX = storeb
                 Label3.Text = ""
@@ -488,11 +496,13 @@ Public Class Form1
                 Button5.Visible = True
                 gr1.FillRectangle(New SolidBrush(Color.Black), 0, 0, pic1.Width, pic1.Height)
                 For zeil1 = 1 To bahnn
-                    pic1.SetPixel(bahnx(zeil1), bahny(zeil1), Color.White)
-                    pic1.SetPixel(bahnx(zeil1) + 1, bahny(zeil1), Color.White)
-                    pic1.SetPixel(bahnx(zeil1) - 1, bahny(zeil1), Color.White)
-                    pic1.SetPixel(bahnx(zeil1), bahny(zeil1) + 1, Color.White)
-                    pic1.SetPixel(bahnx(zeil1), bahny(zeil1) - 1, Color.White)
+                    If bahnx(zeil1) > 0 And bahnx(zeil1) < pic1.Width - 1 And bahny(zeil1) > 0 And bahny(zeil1) < pic1.Height - 1 Then
+                        pic1.SetPixel(bahnx(zeil1), bahny(zeil1), Color.White)
+                        pic1.SetPixel(bahnx(zeil1) + 1, bahny(zeil1), Color.White)
+                        pic1.SetPixel(bahnx(zeil1) - 1, bahny(zeil1), Color.White)
+                        pic1.SetPixel(bahnx(zeil1), bahny(zeil1) + 1, Color.White)
+                        pic1.SetPixel(bahnx(zeil1), bahny(zeil1) - 1, Color.White)
+                    End If
                 Next
                 For an = 0 To 2 * Math.PI Step 0.012271846303085129
                     xw = CInt(Math.Sin(an) * (18000 + HScrollBar2.Value) + pic1.Width / 2 + HScrollBar4.Value)
@@ -505,11 +515,13 @@ Public Class Form1
             Case Else
                 gr1.FillRectangle(New SolidBrush(Color.Black), 0, 0, pic1.Width, pic1.Height)
                 For zeil1 = 1 To bahnn
-                    pic1.SetPixel(bahnx(zeil1), bahny(zeil1), Color.White)
-                    pic1.SetPixel(bahnx(zeil1) + 1, bahny(zeil1), Color.White)
-                    pic1.SetPixel(bahnx(zeil1) - 1, bahny(zeil1), Color.White)
-                    pic1.SetPixel(bahnx(zeil1), bahny(zeil1) + 1, Color.White)
-                    pic1.SetPixel(bahnx(zeil1), bahny(zeil1) - 1, Color.White)
+                    If bahnx(zeil1) > 0 And bahnx(zeil1) < pic1.Width - 1 And bahny(zeil1) > 0 And bahny(zeil1) < pic1.Height - 1 Then
+                        pic1.SetPixel(bahnx(zeil1), bahny(zeil1), Color.White)
+                        pic1.SetPixel(bahnx(zeil1) + 1, bahny(zeil1), Color.White)
+                        pic1.SetPixel(bahnx(zeil1) - 1, bahny(zeil1), Color.White)
+                        pic1.SetPixel(bahnx(zeil1), bahny(zeil1) + 1, Color.White)
+                        pic1.SetPixel(bahnx(zeil1), bahny(zeil1) - 1, Color.White)
+                    End If
                 Next
                 For an = 0 To 2 * Math.PI Step 0.012271846303085129
                     xw = CInt(Math.Sin(an) * (18000 + HScrollBar2.Value) + pic1.Width / 2 + HScrollBar4.Value)
@@ -523,7 +535,8 @@ Public Class Form1
     End Sub
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
-        draw_bahn(True)
+        ' With no points there is nothing to fit, so Auto only redraws.
+        draw_bahn(bahnn > 0)
     End Sub
 
     Private Sub HScrollBar1_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles HScrollBar1.Scroll

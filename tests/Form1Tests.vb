@@ -62,6 +62,35 @@ Public Class Form1Tests
         Return i <= steps.Length + 21
     End Function
 
+    ' Clicks Auto and looks at Curve every second; after the given seconds it ends the search itself.
+    ' Returns whether Auto ended by itself; still tells whether Curve stood still between two looks.
+    Private Shared Function Auto(f As Form1, seconds As Integer, Optional ByRef still As Boolean = False) As Boolean
+        Dim ticks = 0, last = Integer.MinValue, stood = False
+        Dim t As New Timer With {.Interval = 1000}
+        AddHandler t.Tick, Sub()
+                               ticks += 1
+                               stood = stood OrElse f.Curve = last
+                               last = f.Curve
+                               If ticks >= seconds Then
+                                   f.ShiftX = 100000
+                                   f.Curve = -100000
+                               End If
+                           End Sub
+        t.Start()
+        Ctl(Of Button)(f, "Button4").PerformClick()
+        t.Stop()
+        still = stood
+        Return ticks < seconds
+    End Function
+
+    Private Shared Function Circle(width As Integer, height As Integer, slider2 As Integer, radius As Double, top As Point, ParamArray dxs() As Integer) As String
+        Dim ini = "WindowWidth=" & width & vbCrLf & "WindowHeight=" & height & vbCrLf & "Slider2=" & slider2 & vbCrLf
+        For n = 1 To dxs.Length
+            ini &= "Point" & n & "= " & (top.X + dxs(n - 1)) & "/" & CInt(top.Y + radius - Math.Sqrt(radius ^ 2 - dxs(n - 1) ^ 2)) & vbCrLf
+        Next
+        Return ini
+    End Function
+
     <Fact>
     Sub Job1_StartRestoresIni()
         Dim f = Open(Saved)
@@ -158,17 +187,30 @@ Public Class Form1Tests
     <Fact>
     Sub Job6_AutoFitsPoints()
         ' Seven points on a circle of radius 12000 whose top is (468, 54), in an 876 x 188 picture.
-        Dim ini = "WindowWidth=900" & vbCrLf & "WindowHeight=420" & vbCrLf
-        Dim n = 1
-        For Each dx In {-390, -260, -130, 0, 130, 260, 390}
-            ini &= "Point" & n & "= " & (468 + dx) & "/" & CInt(54 + 12000 - Math.Sqrt(12000.0 ^ 2 - dx ^ 2)) & vbCrLf
-            n += 1
-        Next
-        Dim f = Open(ini)
-        Ctl(Of Button)(f, "Button4").PerformClick()
+        Dim f = Open(Circle(900, 420, 0, 12000, New Point(468, 54), -390, -260, -130, 0, 130, 260, 390))
+        Assert.True(Auto(f, 60))
         Assert.Equal(-40, Ctl(Of HScrollBar)(f, "HScrollBar3").Value)
         Assert.InRange(Ctl(Of HScrollBar)(f, "HScrollBar2").Value, -6800, -4000)
         Assert.InRange(Ctl(Of HScrollBar)(f, "HScrollBar4").Value, -60, 60)
+        f.Dispose()
+        ' No points: nothing to fit.
+        f = Open(Nothing)
+        Assert.True(Auto(f, 20))
+        f.Dispose()
+        ' The highest point's neighbours 4 px apart in x.
+        f = Open("Point1= 300/60" & vbCrLf & "Point2= 302/54" & vbCrLf & "Point3= 304/60" & vbCrLf)
+        Assert.True(Auto(f, 20))
+        f.Dispose()
+        ' A tight circle in a 68 px high picture: the search step shrinks to nothing.
+        Dim still As Boolean
+        f = Open(Circle(900, 300, 0, 2500, New Point(468, 3), -390, -260, -130, 0, 130, 260, 390))
+        Auto(f, 15, still)
+        Assert.False(still)
+        f.Dispose()
+        ' A flat track fits best beyond the Durchmesser bar, which then stops at its end.
+        f = Open(Circle(900, 420, 5000, 30000, New Point(468, 54), -390, -260, -130, 0, 130, 260, 390))
+        Assert.True(Auto(f, 60))
+        Assert.Equal(18000, Ctl(Of HScrollBar)(f, "HScrollBar2").Value)
         f.Dispose()
     End Sub
 
@@ -268,6 +310,11 @@ Public Class Form1Tests
         Dim picture = Ctl(Of PictureBox)(f, "PictureBox1")
         Assert.Equal(picture.Bottom + 12, Ctl(Of Button)(f, "Button1").Top)
         Assert.Equal(New Size(700, 420), New Size(f.windowwidth, f.windowheight))
+        ' A point that the smaller picture no longer holds stays, undrawn.
+        ClickPicture(f, 600, 150)
+        f.Size = New Size(580, 300)
+        Scroll(f, "HScrollBar2", -6000)
+        Assert.Equal(1, f.bahnn)
         f.Dispose()
     End Sub
 
