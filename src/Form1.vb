@@ -367,27 +367,27 @@ Public Class Form1
     ''' highest point.
     ''' </summary>
     Private Sub draw_bahn(ByVal calibrate As Boolean)
-        Dim aktdev As Integer
-        Dim mindev As Integer = 0
-        Dim minstart As Integer = 1000
-        Dim mlcurve As Integer
-        Dim storea, storeb As Integer
-        Dim maxy, minx As Integer
+        Dim loopdev As Integer
+        Dim maxyvalue As Integer = 0
+        Dim minyvalue As Integer = 1000
+        Dim startcurve As Integer
+        Dim bestcurve, bestshiftx As Integer
+        Dim maxy, miny As Integer
         Dim zeil1 As Integer
         Dim an As Double
-        Dim minc As Integer
-        Dim itterstepc As Integer
-        Dim maxz As Integer
+        Dim mindev As Integer
+        Dim aktdev As Integer
+        Dim overshoot As Integer
         Dim itterstep As Integer
-        Dim aff, aff1 As Integer
+        Dim trackx, tracky As Integer
         Dim xw, yw, xw2, yw2 As Integer
         Select Case calibrate
             Case True
                 Button5.Visible = False
                 calibrating = True
                 gr1.FillRectangle(New SolidBrush(Color.Black), 0, 0, pic1.Width, pic1.Height)
-                minstart = 10000
-                mindev = 0
+                minyvalue = 10000
+                maxyvalue = 0
                 ' The highest point (smallest y) pins the track top. The lowest point (index maxy)
                 ' steers the curvature search.
                 For zeil1 = 1 To bahnn
@@ -398,39 +398,39 @@ Public Class Form1
                         pic1.SetPixel(bahnx(zeil1), bahny(zeil1) + 1, Color.White)
                         pic1.SetPixel(bahnx(zeil1), bahny(zeil1) - 1, Color.White)
                     End If
-                    If bahny(zeil1) < minstart Then
-                        minstart = bahny(zeil1)
-                        minx = zeil1
+                    If bahny(zeil1) < minyvalue Then
+                        minyvalue = bahny(zeil1)
+                        miny = zeil1
                     End If
-                    If bahny(zeil1) > mindev Then
-                        mindev = bahny(zeil1)
+                    If bahny(zeil1) > maxyvalue Then
+                        maxyvalue = bahny(zeil1)
                         maxy = zeil1
                     End If
                 Next
-                HScrollBar3.Value = CInt(minstart - pic1.Height / 2)
-                HScrollBar4.Value = CInt(bahnx(minx) - pic1.Width / 2)
+                HScrollBar3.Value = CInt(minyvalue - pic1.Height / 2)
+                HScrollBar4.Value = CInt(bahnx(miny) - pic1.Width / 2)
                 PictureBox1.Image = pic1
                 Application.DoEvents()
                 startwinkel = Math.Asin(((pic1.Width - 1 - HScrollBar4.Value - pic1.Width / 2) / (18000 + Curve))) + Math.PI
                 endwinkel = Math.Asin(((1 - HScrollBar4.Value - pic1.Width / 2) / (18000 + Curve))) + Math.PI
                 schrittweite = -0.000000072921235169903751
-                mlcurve = HScrollBar2.Value + 18000
+                startcurve = HScrollBar2.Value + 18000
                 itterstep = 1000
-                minc = 10000
+                mindev = 10000
                 ' Tries ShiftX from the x of the point before the highest to the x of the one
                 ' after it, in tenths of that span but at least 1 px. The highest point must
                 ' therefore be neither the first nor the last stored point. The loop variable is
                 ' the ShiftX field itself.
-                For ShiftX = CInt(bahnx(minx - 1) - pic1.Width / 2) To CInt(bahnx(minx + 1) - pic1.Width / 2) Step Math.Max(1, CInt(Math.Abs(bahnx(minx - 1) - bahnx(minx + 1)) / 10))
-                    aktdev = 10000
-                    If minc > 0 Then
-                        maxz = 0
-                        Curve = mlcurve
-                        ' Curve falls from mlcurve by itterstep. When the track passes more than
+                For ShiftX = CInt(bahnx(miny - 1) - pic1.Width / 2) To CInt(bahnx(miny + 1) - pic1.Width / 2) Step Math.Max(1, CInt(Math.Abs(bahnx(miny - 1) - bahnx(miny + 1)) / 10))
+                    loopdev = 10000
+                    If mindev > 0 Then
+                        overshoot = 0
+                        Curve = startcurve
+                        ' Curve falls from startcurve by itterstep. When the track passes more than
                         ' 10 px below the lowest point, the loop ends and the step becomes a
                         ' twentieth of the gap to the last curve that was still 10 px above it, but
                         ' at least 1. itterstep carries over to the next ShiftX.
-                        While Curve > (HScrollBar2.Value - 18000) And maxz = 0
+                        While Curve > (HScrollBar2.Value - 18000) And overshoot = 0
                             Curve = CInt(Curve - itterstep)
                             gr1.FillRectangle(New SolidBrush(Color.Black), 0, 0, pic1.Width, pic1.Height)
                             For zeil1 = 1 To bahnn
@@ -442,43 +442,43 @@ Public Class Form1
                                     pic1.SetPixel(bahnx(zeil1), bahny(zeil1) - 1, Color.White)
                                 End If
                             Next
-                            itterstepc = 0
+                            aktdev = 0
                             ' Samples a quarter turn beyond each visible end. A point is counted
                             ' at every sample whose x equals its x, so it can count more than
                             ' once.
                             For an = startwinkel + Math.PI / 4 To endwinkel - Math.PI / 4 Step -0.000012271846303085129
-                                aff = CInt(Math.Sin(an) * (18000 + Curve) + pic1.Width / 2 + ShiftX)
-                                aff1 = CInt(Math.Cos(an) * (18000 + Curve) + (18000 + Curve) + pic1.Height / 2 + HScrollBar3.Value)
-                                If aff > 0 And aff < pic1.Width - 1 And aff1 > 0 And aff1 < pic1.Height - 1 Then
+                                trackx = CInt(Math.Sin(an) * (18000 + Curve) + pic1.Width / 2 + ShiftX)
+                                tracky = CInt(Math.Cos(an) * (18000 + Curve) + (18000 + Curve) + pic1.Height / 2 + HScrollBar3.Value)
+                                If trackx > 0 And trackx < pic1.Width - 1 And tracky > 0 And tracky < pic1.Height - 1 Then
                                     For zeil1 = 1 To bahnn
-                                        If aff = bahnx(zeil1) Then
-                                            itterstepc = itterstepc + Math.Abs(bahny(zeil1) - aff1)
-                                            If zeil1 = maxy And aff1 > (bahny(zeil1) + 10) Then
-                                                maxz = 1
-                                                itterstep = Math.Max(1, CInt((mlcurve - Curve) / 20))
+                                        If trackx = bahnx(zeil1) Then
+                                            aktdev = aktdev + Math.Abs(bahny(zeil1) - tracky)
+                                            If zeil1 = maxy And tracky > (bahny(zeil1) + 10) Then
+                                                overshoot = 1
+                                                itterstep = Math.Max(1, CInt((startcurve - Curve) / 20))
                                             End If
-                                            If zeil1 = maxy And aff1 < bahny(zeil1) - 10 Then
-                                                mlcurve = Curve
+                                            If zeil1 = maxy And tracky < bahny(zeil1) - 10 Then
+                                                startcurve = Curve
                                             End If
                                         End If
-                                        pic1.SetPixel(aff, aff1, Color.White)
+                                        pic1.SetPixel(trackx, tracky, Color.White)
                                     Next
                                 End If
                             Next
-                            ' Average deviation per point in pixels. minc keeps the best over the
-                            ' whole search, with storea and storeb holding its Curve and ShiftX.
-                            itterstepc = CInt(itterstepc / bahnn)
-                            Label3.Text = "Akt. Abweichung: " & itterstepc
-                            Label7.Text = "Min. Abweichung: " & minc
-                            If itterstepc < minc Then
-                                minc = itterstepc
-                                storea = Curve
-                                storeb = ShiftX
+                            ' Average deviation per point in pixels. mindev keeps the best over the
+                            ' whole search, with bestcurve and bestshiftx holding its Curve and ShiftX.
+                            aktdev = CInt(aktdev / bahnn)
+                            Label3.Text = "Akt. Abweichung: " & aktdev
+                            Label7.Text = "Min. Abweichung: " & mindev
+                            If aktdev < mindev Then
+                                mindev = aktdev
+                                bestcurve = Curve
+                                bestshiftx = ShiftX
                             End If
-                            If itterstepc < aktdev Then
-                                aktdev = itterstepc
+                            If aktdev < loopdev Then
+                                loopdev = aktdev
                             End If
-                            Label6.Text = "Loop Abweichung: " & aktdev
+                            Label6.Text = "Loop Abweichung: " & loopdev
                             PictureBox1.Image = pic1
                             Application.DoEvents()
                         End While
@@ -486,10 +486,10 @@ Public Class Form1
                 Next
                 ' Only the best Curve and ShiftX are applied. ShiftY keeps the value set from the
                 ' highest point.
-                HScrollBar2.Value = Math.Min(storea, HScrollBar2.Maximum)
+                HScrollBar2.Value = Math.Min(bestcurve, HScrollBar2.Maximum)
                 Curve = HScrollBar2.Value
-                HScrollBar4.Value = storeb
-                ShiftX = storeb
+                HScrollBar4.Value = bestshiftx
+                ShiftX = bestshiftx
                 Label3.Text = ""
                 Label6.Text = ""
                 Label7.Text = ""
