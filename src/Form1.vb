@@ -167,20 +167,20 @@ Public Class Form1
     ''' and track are not redrawn here.
     ''' </summary>
     Sub init()
-        Dim bempic, bemhoe As Integer
+        Dim picwidth, picheight As Integer
         If initializing = False Then
-            bempic = Me.Width - 24
-            bemhoe = Me.Height - 232
-            PictureBox1.Width = bempic
-            PictureBox1.Height = bemhoe
-            y = bemhoe / 2
+            picwidth = Me.Width - 24
+            picheight = Me.Height - 232
+            PictureBox1.Width = picwidth
+            PictureBox1.Height = picheight
+            y = picheight / 2
             If pic1 IsNot Nothing Then
                 gr1.Dispose()
                 pic1.Dispose()
             End If
-            pic1 = New Bitmap(bempic, bemhoe)
+            pic1 = New Bitmap(picwidth, picheight)
             gr1 = Graphics.FromImage(pic1)
-            gr1.FillRectangle(New SolidBrush(Color.Black), 0, 0, bempic, bemhoe)
+            gr1.FillRectangle(New SolidBrush(Color.Black), 0, 0, picwidth, picheight)
             Button1.Top = PictureBox1.Top + PictureBox1.Height + 12
             Button2.Top = PictureBox1.Top + PictureBox1.Height + 12
             Button5.Top = PictureBox1.Top + PictureBox1.Height + 44
@@ -271,7 +271,7 @@ Public Class Form1
     ''' </summary>
     Private Sub PictureBox1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDown
         Dim samp As Double
-        Dim xw, xalt, yalt, curra As Integer
+        Dim xw, xalt, yalt, trackx As Integer
         If pixelrunning = True Then
             xalt = CInt(Int(x))
             yalt = CInt(Int(y))
@@ -279,16 +279,16 @@ Public Class Form1
             xalt = CInt(x)
             x = e.X
             samp = startwinkel
-            curra = 0
+            trackx = 0
             ' Moves forward in jumps of 10 steps until the track x reaches the click, then back
             ' one step at a time. This leaves the angle at or just left of the click.
-            While curra < x
+            While trackx < x
                 samp = samp + schrittweite * 10
-                curra = CInt(Math.Sin(samp) * (18000 + HScrollBar2.Value) + pic1.Width / 2 + HScrollBar4.Value)
+                trackx = CInt(Math.Sin(samp) * (18000 + HScrollBar2.Value) + pic1.Width / 2 + HScrollBar4.Value)
             End While
-            While curra > x
+            While trackx > x
                 samp = samp - schrittweite
-                curra = CInt(Math.Sin(samp) * (18000 + HScrollBar2.Value) + pic1.Width / 2 + HScrollBar4.Value)
+                trackx = CInt(Math.Sin(samp) * (18000 + HScrollBar2.Value) + pic1.Width / 2 + HScrollBar4.Value)
             End While
             winkel = samp
             xw = CInt(Math.Sin(startwinkel) * (18000 + HScrollBar2.Value) + pic1.Width / 2 + HScrollBar4.Value)
@@ -314,8 +314,8 @@ Public Class Form1
         Dim xss As Integer
         Dim pf(3) As Double
         Dim pff(3) As Double
-        Dim aff As Integer
-        Dim aff1 As Integer
+        Dim column As Integer
+        Dim row As Integer
         stilldrawing = True
         xss = CInt(Int(x))
         xst = x - xss
@@ -340,15 +340,15 @@ Public Class Form1
         ' The previous blob is wiped only if it lies inside this 7x7 square. That means at most 2
         ' px left or up, or 1 px right or down, of the new one.
         gr1.FillRectangle(New SolidBrush(Color.Black), CInt(xss) - 2, CInt(yss) - 2, 7, 7)
-        For aff = 0 To 3
-            For aff1 = 0 To 3
-                Dim farb2 As Integer = CInt(350 * pf(aff) * pff(aff1))
-                If farb2 > 255 Then
-                    farb2 = 255
+        For column = 0 To 3
+            For row = 0 To 3
+                Dim brightness As Integer = CInt(350 * pf(column) * pff(row))
+                If brightness > 255 Then
+                    brightness = 255
                 End If
                 ' Pixels outside the bitmap are skipped, and so are row 0 and column 0.
-                If xss + aff > 0 And xss + aff < pic1.Width And yss + aff1 > 0 And yss + aff1 < pic1.Height Then
-                    pic1.SetPixel(CInt(xss + aff), CInt(yss + aff1), Color.FromArgb(farb2, farb2, farb2))
+                If xss + column > 0 And xss + column < pic1.Width And yss + row > 0 And yss + row < pic1.Height Then
+                    pic1.SetPixel(CInt(xss + column), CInt(yss + row), Color.FromArgb(brightness, brightness, brightness))
                 End If
             Next
         Next
@@ -580,18 +580,18 @@ Public Class Form1
     ''' </summary>
     Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         Dim zeil1 As Integer
-        Dim scx As String
+        Dim FileContent As String
 
-        scx = "WindowWidth=" + CStr(windowwidth) + vbCrLf
-        scx = scx + "WindowHeight=" + CStr(windowheight) + vbCrLf
-        scx = scx + "Slider1=" + CStr(HScrollBar1.Value) + vbCrLf
-        scx = scx + "Slider2=" + CStr(HScrollBar2.Value) + vbCrLf
-        scx = scx + "Slider3=" + CStr(HScrollBar4.Value) + vbCrLf
-        scx = scx + "Slider4=" + CStr(HScrollBar3.Value) + vbCrLf
+        FileContent = "WindowWidth=" + CStr(windowwidth) + vbCrLf
+        FileContent = FileContent + "WindowHeight=" + CStr(windowheight) + vbCrLf
+        FileContent = FileContent + "Slider1=" + CStr(HScrollBar1.Value) + vbCrLf
+        FileContent = FileContent + "Slider2=" + CStr(HScrollBar2.Value) + vbCrLf
+        FileContent = FileContent + "Slider3=" + CStr(HScrollBar4.Value) + vbCrLf
+        FileContent = FileContent + "Slider4=" + CStr(HScrollBar3.Value) + vbCrLf
         For zeil1 = 1 To bahnn
-            scx = scx + "Point" + CStr(zeil1) + "= " + CStr(bahnx(zeil1)) + "/" + CStr(bahny(zeil1)) + vbCrLf
+            FileContent = FileContent + "Point" + CStr(zeil1) + "= " + CStr(bahnx(zeil1)) + "/" + CStr(bahny(zeil1)) + vbCrLf
         Next
-        SaveTextToFile(scx, "SWMT.ini")
+        SaveTextToFile(FileContent, "SWMT.ini")
         End
     End Sub
     ''' <summary>
@@ -619,11 +619,11 @@ Public Class Form1
     Public Function SaveTextToFile(ByVal strData As String, _
       ByVal FullPath As String, Optional ByVal ErrInfo As String = "") As Boolean
         Dim bAns As Boolean = False
-        Dim objReader As StreamWriter
+        Dim objWriter As StreamWriter
         Try
-            objReader = New StreamWriter(FullPath, False, Encoding.Default)
-            objReader.Write(strData)
-            objReader.Close()
+            objWriter = New StreamWriter(FullPath, False, Encoding.Default)
+            objWriter.Write(strData)
+            objWriter.Close()
             bAns = True
         Catch Ex As Exception
             ErrInfo = Ex.Message
