@@ -48,10 +48,8 @@ Public Class Form1
         Dim Pos1 As Integer
         Dim Posn As Integer
         Dim line As String
-        Dim start As String
         Dim zeil1 As Integer
-        start = ""
-        FileContent = GetFileContents("SWMT.ini", start)
+        FileContent = GetFileContents("SWMT.ini")
         Pos1 = InStr(UCase(FileContent), "WINDOWWIDTH")
         If Pos1 > 0 Then
             ' The value is the text after '=' up to the next CrLf. With no CrLf it runs to the end
@@ -189,10 +187,6 @@ Public Class Form1
             Label7.Top = PictureBox1.Top + PictureBox1.Height + 100
             GroupBox1.Top = PictureBox1.Top + PictureBox1.Height + 4
             GroupBox2.Top = PictureBox1.Top + PictureBox1.Height + 76
-            If ShiftY = 0 Then
-            End If
-            If ShiftX = 0 Then
-            End If
             TextBox1.Text = CStr(HScrollBar1.Value)
             PictureBox1.Image = pic1
         End If
@@ -249,7 +243,7 @@ Public Class Form1
             ' The step is schrittweite times elapsed ms times bar value/1000. Example: 20 ms at
             ' bar value 500 moves as far as 10 ms at 1000. The first step uses whatever ticksdiff
             ' the previous run left, which is 0 on the very first run.
-            winkel = winkel + schrittweite * ticksdiff * CDbl(HScrollBar1.Value) / 1000
+            winkel = winkel + schrittweite * ticksdiff * HScrollBar1.Value / 1000
             x = Math.Sin(winkel) * (18000 + HScrollBar2.Value) + pic1.Width / 2 + HScrollBar4.Value
             y = Math.Cos(winkel) * (18000 + HScrollBar2.Value) + (18000 + HScrollBar2.Value) + pic1.Height / 2 + HScrollBar3.Value
             draw_pixel()
@@ -295,7 +289,7 @@ Public Class Form1
             ' Suggested speed = speed * (star x - xw) / (click x - xw), where xw is the track
             ' start. Example: speed 1000, with the star 300 px and the click 400 px past xw, gives
             ' 750.
-            Label6.Text = "Empfehlung: " & CStr(Int((HScrollBar1.Value * (xalt - xw)) / (x - xw)))
+            Label6.Text = "Empfehlung: " & Int((HScrollBar1.Value * (xalt - xw)) / (x - xw))
         ElseIf bahnn < 100 Then
             bahnn = bahnn + 1
             bahnx(bahnn) = e.X + 1
@@ -339,7 +333,7 @@ Public Class Form1
         pff(3) = pff(3) / 255
         ' The previous blob is wiped only if it lies inside this 7x7 square. That means at most 2
         ' px left or up, or 1 px right or down, of the new one.
-        gr1.FillRectangle(New SolidBrush(Color.Black), CInt(xss) - 2, CInt(yss) - 2, 7, 7)
+        gr1.FillRectangle(New SolidBrush(Color.Black), xss - 2, yss - 2, 7, 7)
         For column = 0 To 3
             For row = 0 To 3
                 Dim brightness As Integer = CInt(350 * pf(column) * pff(row))
@@ -348,7 +342,7 @@ Public Class Form1
                 End If
                 ' Pixels outside the bitmap are skipped, and so are row 0 and column 0.
                 If xss + column > 0 And xss + column < pic1.Width And yss + row > 0 And yss + row < pic1.Height Then
-                    pic1.SetPixel(CInt(xss + column), CInt(yss + row), Color.FromArgb(brightness, brightness, brightness))
+                    pic1.SetPixel(xss + column, yss + row, Color.FromArgb(brightness, brightness, brightness))
                 End If
             Next
         Next
@@ -431,7 +425,7 @@ Public Class Form1
                         ' twentieth of the gap to the last curve that was still 10 px above it, but
                         ' at least 1. itterstep carries over to the next ShiftX.
                         While Curve > (HScrollBar2.Value - 18000) And overshoot = 0
-                            Curve = CInt(Curve - itterstep)
+                            Curve = Curve - itterstep
                             gr1.FillRectangle(New SolidBrush(Color.Black), 0, 0, pic1.Width, pic1.Height)
                             For zeil1 = 1 To bahnn
                                 If bahnx(zeil1) > 0 And bahnx(zeil1) < pic1.Width - 1 And bahny(zeil1) > 0 And bahny(zeil1) < pic1.Height - 1 Then
